@@ -421,15 +421,15 @@ Module Module1_VelroRa
                                 pline.AddVertexAt(i, currentPoint, bulge, startWidth, endWidth)
                             End If
 
-                            ' This check runs inside the vertex loop, after each vertex is
-                            ' handled.
-                            If greska = 0 Then ' append the new polyline in the blocktable
-                                acBlkTblRec.AppendEntity(pline)
-                                Tx.AddNewlyCreatedDBObject(pline, True)
-                            Else
-                                'ne zapisuj
-                            End If
                         Next
+                        ' The copy is added once, after every vertex is handled, and only when
+                        ' all of them converted.
+                        If greska = 0 Then ' append the new polyline in the blocktable
+                            acBlkTblRec.AppendEntity(pline)
+                            Tx.AddNewlyCreatedDBObject(pline, True)
+                        Else
+                            'ne zapisuj
+                        End If
                     End If
                     If TypeOf ent Is Polyline2d Then 'radi
                         If Debug_ = True Then doc.Editor.WriteMessage("Polyline2d  " & Vrijeme().ToString)
