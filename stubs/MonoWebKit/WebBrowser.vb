@@ -104,11 +104,9 @@ Namespace Mono.WebKit
         End Sub
 
         Public Sub Reload() Implements INavigation.Reload
-            Throw New NotSupportedException()
         End Sub
 
         Public Sub Reload(option1 As ReloadOption) Implements INavigation.Reload
-            Throw New NotSupportedException()
         End Sub
 
         Public Sub [Stop]() Implements INavigation.Stop
