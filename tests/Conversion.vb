@@ -65,4 +65,14 @@ Public Class Conversion
             Assert.Equal(originals, d.Lines())
         End Using
     End Sub
+
+    <Fact>
+    Public Sub ConversionStillWorksAfterTheT7dDialog()
+        Using d As New Drawing("POINT 400000 5070000 7")
+            d.Select(d.Ids().ToArray())
+            d.T7D(Sub(dialog) Drawing.Click(dialog, "Button1"))
+            Drawing.Click(Drawing.Palette(), "Button2")
+            Drawing.AssertLines({"POINT 400000 5070000 7", "POINT 5517050.0676 5068733.5263 7"}, d.Lines())
+        End Using
+    End Sub
 End Class

@@ -1,7 +1,8 @@
 ' Stand-in browser engine for Mono's WebBrowser control (Mono loads the assembly mono-webkit when
 ' MONO_BROWSER_ENGINE=webkit). It does not draw pages: Navigation.Go reads a local page, runs its
 ' script tags with Jint and raises LoadFinished; Document.InvokeScript evaluates code in that
-' page's engine. Every other member does nothing or throws NotSupportedException.
+' page's engine; Reload runs the page again. Every other member does nothing or throws
+' NotSupportedException.
 Imports System.Reflection
 Imports System.Runtime.Remoting.Activation
 Imports System.Runtime.Remoting.Messaging
@@ -36,6 +37,7 @@ Namespace Mono.WebKit
         Implements INavigation
 
         Private ReadOnly page As New Page()
+        Private url As String
         Private ReadOnly handlers As New Dictionary(Of String, [Delegate])
 
         Public Sub New()
@@ -74,6 +76,7 @@ Namespace Mono.WebKit
         End Function
 
         Public Sub Go(url As String) Implements INavigation.Go
+            Me.url = url
             page.Open(If(url.StartsWith("file:", StringComparison.OrdinalIgnoreCase), New Uri(url).LocalPath, url))
             Dim loadFinished = DirectCast(Handler("LoadFinished"), LoadFinishedEventHandler)
             If loadFinished IsNot Nothing Then loadFinished(GetTransparentProxy(), New LoadFinishedEventArgs(url))
@@ -103,10 +106,13 @@ Namespace Mono.WebKit
             Throw New NotSupportedException()
         End Sub
 
+        ''' <summary>WebBrowser drops its document when it is disabled or enabled, and reloads.</summary>
         Public Sub Reload() Implements INavigation.Reload
+            If url IsNot Nothing Then Go(url)
         End Sub
 
         Public Sub Reload(option1 As ReloadOption) Implements INavigation.Reload
+            Reload()
         End Sub
 
         Public Sub [Stop]() Implements INavigation.Stop
