@@ -8,7 +8,6 @@ Namespace Teigha.DatabaseServices
     Public Enum OpenMode
         ForRead
         ForWrite
-        ForNotify
     End Enum
 
     Public Structure ObjectId
@@ -346,7 +345,6 @@ Namespace Teigha.DatabaseServices
 
         Public Sub AppendVertex(vertex As TVertex)
             vertices.Add(vertex)
-            If Database IsNot Nothing Then Database.Add(vertex)
         End Sub
 
         Friend Overrides Function Children() As IEnumerable(Of DBObject)

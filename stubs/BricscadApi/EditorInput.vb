@@ -7,7 +7,6 @@ Namespace Bricscad.EditorInput
     Public Enum PromptStatus
         OK
         Cancel
-        [Error]
     End Enum
 
     Public Class SelectionSet
