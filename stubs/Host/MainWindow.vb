@@ -34,7 +34,7 @@ Public Class MainWindow
         Application.MainWindow = Me
         AddHandler Document.StringSent, AddressOf Execute
         AddHandler Document.Editor.MessageWritten, AddressOf ShowMessage
-        AddHandler entities.SelectedIndexChanged, Sub() Document.Editor.SetImpliedSelection(entities.SelectedIndices.Cast(Of Integer).Select(Function(i) rowIds(i)).ToArray())
+        AddHandler entities.SelectedIndexChanged, Sub() Document.Editor.SetImpliedSelection(SelectedIds().ToArray())
         AddHandler commandLine.KeyDown, AddressOf CommandLine_KeyDown
         RefreshList()
         Netload(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "VelroRa.dll"))
@@ -93,7 +93,7 @@ Public Class MainWindow
 
     ''' <summary>Lists model space again, keeping the rows selected whose entities remain.</summary>
     Private Sub RefreshList()
-        Dim selected = entities.SelectedIndices.Cast(Of Integer).Select(Function(i) rowIds(i)).ToList()
+        Dim selected = SelectedIds().ToList()
         entities.BeginUpdate()
         entities.Items.Clear()
         rowIds.Clear()
@@ -109,6 +109,10 @@ Public Class MainWindow
         Next
         entities.EndUpdate()
     End Sub
+
+    Private Function SelectedIds() As IEnumerable(Of ObjectId)
+        Return entities.SelectedIndices.Cast(Of Integer).Select(Function(i) rowIds(i))
+    End Function
 
     Private Sub ShowMessage(text As String)
         messages.AppendText(text)
