@@ -13,7 +13,7 @@ Namespace Mono.WebKit
 
         Private Shared ReadOnly ScriptTag As New Regex("<script([^>]*)>([\s\S]*?)</script\s*>", RegexOptions.IgnoreCase)
         Private Shared ReadOnly SrcAttribute As New Regex("\bsrc\s*=\s*[""']([^""']+)[""']", RegexOptions.IgnoreCase)
-        Private engine As New Engine()
+        Private engine As Engine
 
         ''' <summary>Runs the page's script tags in order: inline ones, and src relative to the page.</summary>
         Friend Sub Open(file As String)
