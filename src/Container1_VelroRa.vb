@@ -19,6 +19,8 @@ Public Class Container1_VelroRa
     ''' </summary>
     Private Sub Button1_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button1.Click
         Dim doc As Document = Bricscad.ApplicationServices.Application.DocumentManager.MdiActiveDocument
+        ' With no drawing open there is nothing to send the command to.
+        If doc Is Nothing Then Exit Sub
         ' Two Escape characters cancel whatever command is running, so the command string that
         ' follows is not taken as input to it.
         doc.SendStringToExecute(Chr(27) + Chr(27), True, False, False)
@@ -45,12 +47,14 @@ Public Class Container1_VelroRa
 
     Private Sub Button2_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button2.Click
         Dim doc As Document = Bricscad.ApplicationServices.Application.DocumentManager.MdiActiveDocument
+        If doc Is Nothing Then Exit Sub
         doc.SendStringToExecute(Chr(27) + Chr(27), True, False, False)
         doc.SendStringToExecute("GK5 ", True, False, False)
     End Sub
 
     Private Sub Button3_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button3.Click
         Dim doc As Document = Bricscad.ApplicationServices.Application.DocumentManager.MdiActiveDocument
+        If doc Is Nothing Then Exit Sub
         doc.SendStringToExecute(Chr(27) + Chr(27), True, False, False)
         doc.SendStringToExecute("GK6 ", True, False, False)
 
@@ -58,6 +62,7 @@ Public Class Container1_VelroRa
 
     Private Sub Button4_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button4.Click
         Dim doc As Document = Bricscad.ApplicationServices.Application.DocumentManager.MdiActiveDocument
+        If doc Is Nothing Then Exit Sub
         doc.SendStringToExecute(Chr(27) + Chr(27), True, False, False)
         doc.SendStringToExecute("WGS84 ", True, False, False)
 
@@ -65,6 +70,7 @@ Public Class Container1_VelroRa
 
     Private Sub Button5_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button5.Click
         Dim doc As Document = Bricscad.ApplicationServices.Application.DocumentManager.MdiActiveDocument
+        If doc Is Nothing Then Exit Sub
         doc.SendStringToExecute(Chr(27) + Chr(27), True, False, False)
         doc.SendStringToExecute("T7D ", True, False, False)
 

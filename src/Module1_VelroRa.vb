@@ -57,6 +57,8 @@ Module Module1_VelroRa
 
             idArray = New ObjectIdCollection(ss.GetObjectIds())
             For Each id As ObjectId In idArray
+                ' Err tells below whether any statement failed for this object.
+                Err.Clear()
                 Dim acBlkTbl As BlockTable
                 Dim acBlkTblRec As BlockTableRecord
                 Dim sPoint As String
@@ -69,8 +71,9 @@ Module Module1_VelroRa
                     ' Every copy goes into model space, whatever space the original is in.
                     acBlkTblRec = Tx.GetObject(acBlkTbl(BlockTableRecord.ModelSpace), OpenMode.ForWrite)
 
-                    ' The clone is what gets changed and added. The original keeps its position.
-                    ent = Tx.GetObject(id, OpenMode.ForWrite)
+                    ' The clone is what gets changed and added. The original keeps its position,
+                    ' so it is only read, which also works on a locked layer.
+                    ent = Tx.GetObject(id, OpenMode.ForRead)
 
                     brojac = brojac + 1
                     myPalette.MyVerticalProgressBar1.Value = brojac
@@ -193,8 +196,9 @@ Module Module1_VelroRa
                                 xy1 = xy1.Replace(".", ",")
                                 xy2 = xy2.Replace(".", ",")
                             End If
-                            ' The position is read from Position, but the converted point is
-                            ' written to AlignmentPoint.
+                            ' The converted point goes to Position, where left-justified text
+                            ' sits, and to AlignmentPoint, which places any other justification.
+                            ent3.Position = New Point3d(xy1, xy2, z)
                             ent3.AlignmentPoint = New Point3d(xy1, xy2, z)
                             acBlkTblRec.AppendEntity(ent3)
                             Tx.AddNewlyCreatedDBObject(ent3, True)
@@ -543,8 +547,9 @@ Module Module1_VelroRa
                     End If
 
                     ' Commit makes the copies that were added and not erased for this object
-                    ' permanent.
-                    Tx.Commit()
+                    ' permanent. After any failed statement nothing is committed, so no copy is
+                    ' left at an unconverted or another object's point.
+                    If Err.Number = 0 Then Tx.Commit()
                     Tx.Dispose()
 
                 End Using

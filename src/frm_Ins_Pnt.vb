@@ -39,17 +39,20 @@ Public Class frm_Ins_Pnt
             ' Only FileName is read, so when several files are selected only the first one is
             ' loaded.
             Dim reader As StreamReader = File.OpenText(OpenFileDialog1.FileName)
+            ' A file that cannot be opened leaves reader Nothing and the list empty.
+            If reader Is Nothing Then Exit Sub
             Do While reader.Peek >= 0
                 palcic = reader.ReadLine
                 palcic = brisi_visak_razmaka(palcic)
                 ' Lines with no blank after collapsing, such as empty lines or a single token, are
-                ' skipped. Kept lines are read as number, x, y, z, and any fields beyond the
-                ' fourth are ignored.
+                ' skipped, and so are lines of fewer than four fields. Kept lines are read as
+                ' number, x, y, z, and any fields beyond the fourth are ignored.
                 If InStr(1, palcic, " ") = 0 Then
                     Continue Do
                 End If
                 Dim s_array As String()
                 s_array = palcic.Split(New Char() {" "c})
+                If s_array.Length < 4 Then Continue Do
                 Dim objekt As New ListViewItem
                 ' The first field is only a row label; pairing with the other list uses the row
                 ' position, not this text.
@@ -139,7 +142,7 @@ Public Class frm_Ins_Pnt
                 Using trans As Transaction = db.TransactionManager.StartTransaction()
                     Dim bt As BlockTable = DirectCast(trans.GetObject(db.BlockTableId, OpenMode.ForRead), BlockTable)
                     Dim btr As BlockTableRecord = DirectCast(trans.GetObject(bt(BlockTableRecord.ModelSpace), OpenMode.ForWrite), BlockTableRecord)
-                    Dim ent As Entity = DirectCast(trans.GetObject(id, OpenMode.ForWrite), Entity)
+                    Dim ent As Entity = DirectCast(trans.GetObject(id, OpenMode.ForRead), Entity)
                     If TypeOf (ent) Is BlockReference Then
                         Dim blockRef As BlockReference = DirectCast(ent, BlockReference)
 
@@ -300,7 +303,7 @@ Public Class frm_Ins_Pnt
                         ' Iterating a Polyline2d yields its vertex ids; each vertex is written as
                         ' its own row.
                         For Each vertexID In polyline
-                            Dim vertex As Vertex2d = DirectCast(trans.GetObject(vertexID, OpenMode.ForWrite), Vertex2d)
+                            Dim vertex As Vertex2d = DirectCast(trans.GetObject(vertexID, OpenMode.ForRead), Vertex2d)
 
                             Dim X_coor As String = Str(Math.Round(vertex.Position.X, 3))
                             X_coor = X_coor.Replace(",", ".")
@@ -322,7 +325,7 @@ Public Class frm_Ins_Pnt
                         Dim polyline As Polyline3d = DirectCast(ent, Polyline3d)
 
                         For Each vertexID In polyline
-                            Dim vertex As PolylineVertex3d = DirectCast(trans.GetObject(vertexID, OpenMode.ForWrite), PolylineVertex3d)
+                            Dim vertex As PolylineVertex3d = DirectCast(trans.GetObject(vertexID, OpenMode.ForRead), PolylineVertex3d)
 
                             Dim X_coor As String = Str(Math.Round(vertex.Position.X, 3))
                             X_coor = X_coor.Replace(",", ".")
@@ -414,6 +417,8 @@ Public Class frm_Ins_Pnt
             Dim palcic As String
             ' As with the first list, only the first selected file is read.
             Dim reader As StreamReader = File.OpenText(OpenFileDialog1.FileName)
+            ' A file that cannot be opened leaves reader Nothing and the list empty.
+            If reader Is Nothing Then Exit Sub
             Do While reader.Peek >= 0
                 palcic = reader.ReadLine
                 palcic = brisi_visak_razmaka(palcic)
@@ -423,6 +428,7 @@ Public Class frm_Ins_Pnt
 
                 Dim s_array As String()
                 s_array = palcic.Split(New Char() {" "c})
+                If s_array.Length < 4 Then Continue Do
                 Dim objekt As New ListViewItem
                 objekt = ListView2.Items.Add(s_array(0)) ' br:
                 If Strings.Left(s_array(1).ToString, 1) = "." Then
@@ -505,6 +511,8 @@ Public Class frm_Ins_Pnt
             Module1_VelroRa.myPalette.MyVerticalProgressBar1.Maximum = SS.Count + 1
             Module1_VelroRa.myPalette.MyVerticalProgressBar1.Value = array
             For Each id In idlist
+                ' Err tells below whether any statement failed for this object.
+                Err.Clear()
                 array = array + 1
                 ' Progress is advanced before the object is processed, so the bar counts objects
                 ' started rather than objects finished.
@@ -515,7 +523,7 @@ Public Class frm_Ins_Pnt
                     Dim bt As BlockTable = DirectCast(trans.GetObject(db.BlockTableId, OpenMode.ForRead), BlockTable)
                     ' Clones always go to model space, whatever space the original is in.
                     Dim btr As BlockTableRecord = DirectCast(trans.GetObject(bt(BlockTableRecord.ModelSpace), OpenMode.ForWrite), BlockTableRecord)
-                    Dim ent As Entity = DirectCast(trans.GetObject(id, OpenMode.ForWrite), Entity)
+                    Dim ent As Entity = DirectCast(trans.GetObject(id, OpenMode.ForRead), Entity)
                     If TypeOf (ent) Is BlockReference Then
                         Dim blockRef As BlockReference = DirectCast(ent, BlockReference)
                         Dim X_coor As String = Str(Math.Round(blockRef.Position.X, 3))
@@ -670,6 +678,8 @@ Public Class frm_Ins_Pnt
 
                                     Dim clonedText As DBText
                                     clonedText = db_text.Clone()
+                                    ' Left-justified text sits at Position, any other at AlignmentPoint.
+                                    clonedText.Position = New Point3d(CDbl(rtg1), CDbl(rtg2), CDbl(rtg3))
                                     clonedText.AlignmentPoint = New Point3d(CDbl(rtg1), CDbl(rtg2), CDbl(rtg3))
                                     btr.AppendEntity(clonedText)
                                     trans.AddNewlyCreatedDBObject(clonedText, True)
@@ -1138,8 +1148,9 @@ Public Class frm_Ins_Pnt
 
                     End If
 
-                    ' Commits this object's clones before the next object is opened.
-                    trans.Commit()
+                    ' Commits this object's clones before the next object is opened, unless a
+                    ' statement failed, such as a list value that is no number.
+                    If Err.Number = 0 Then trans.Commit()
                     trans.Dispose()
                 End Using
 

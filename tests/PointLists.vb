@@ -62,9 +62,23 @@ Public Class PointLists
     End Sub
 
     <Fact>
+    Public Sub UbaciListuLeavesAListEmptyWhenItsFileCannotBeOpened()
+        Dim locked = ListFile("1 1 2 3")
+        Using d As New Drawing("POINT 1 2 3"), lock As New FileStream(locked, FileMode.Open, FileAccess.ReadWrite, FileShare.None)
+            d.T7D(Sub(dialog)
+                      Load(dialog, "Button2", locked)
+                      Load(dialog, "Button3", locked)
+                      Assert.Empty(Rows(dialog, "ListView1"))
+                      Assert.Empty(Rows(dialog, "ListView2"))
+                      Drawing.Click(dialog, "Button1")
+                  End Sub)
+        End Using
+    End Sub
+
+    <Fact>
     Public Sub KonvertirajCopiesMatchedObjectsToTheConvertedRows()
         Dim originals = {"POINT 1 2 3", "LINE 1 2 3 4 5 6", "LWPOLYLINE 4 5 0 0 0 7 8 0.5 1 1",
-                         "POLYLINE2D 1 2 3 9 9 9", "POINT 50 50 50", "CIRCLE 4 5 6 2"}
+                         "POLYLINE2D 1 2 3 9 9 9", "POINT 50 50 50", "CIRCLE 4 5 6 2", "TEXT 4 5 6 0 0 0 Hi"}
         Using d As New Drawing(originals)
             d.Select(d.Ids().ToArray())
             d.T7D(Sub(dialog)
@@ -77,7 +91,8 @@ Public Class PointLists
                 "LINE 101 102 103 104 105 106",
                 "LWPOLYLINE 204 205 0 0 0 7 8 0.5 1 1",
                 "POLYLINE2D 101 102 103 9 9 9",
-                "CIRCLE 104 105 106 2"}), d.Lines())
+                "CIRCLE 104 105 106 2",
+                "TEXT 104 105 106 104 105 106 Hi"}), d.Lines())
         End Using
     End Sub
 
