@@ -135,10 +135,10 @@ Public Class frm_Ins_Pnt
             ' The counter is per selected object and is incremented before the type tests.
             ' Unsupported objects therefore still use a number and leave a gap. Every row for one
             ' object (both line ends, all polyline vertices) shares that number.
-            Dim array As Integer = 0
+            Dim brojac As Integer = 0
             For Each id In idlist
 
-                array = array + 1
+                brojac = brojac + 1
                 Using trans As Transaction = db.TransactionManager.StartTransaction()
                     Dim bt As BlockTable = DirectCast(trans.GetObject(db.BlockTableId, OpenMode.ForRead), BlockTable)
                     Dim btr As BlockTableRecord = DirectCast(trans.GetObject(bt(BlockTableRecord.ModelSpace), OpenMode.ForWrite), BlockTableRecord)
@@ -155,11 +155,11 @@ Public Class frm_Ins_Pnt
                         y_coor = y_coor.Replace(",", ".")
                         Dim z_coor As Double = (Math.Round(blockRef.Position.Z, 3))
 
-                        ' Example: array 3 at (12.5, 7.25, 0) builds "3  12.5  7.25  0", because
+                        ' Example: brojac 3 at (12.5, 7.25, 0) builds "3  12.5  7.25  0", because
                         ' Str adds a leading blank to each non-negative value. brisi_visak_razmaka
                         ' then reduces this to "3 12.5 7.25 0", the format the list loaders read
                         ' back.
-                        serijski_broj = array & " " & X_coor & " " & y_coor & " " & Str(z_coor)
+                        serijski_broj = brojac & " " & X_coor & " " & y_coor & " " & Str(z_coor)
                         serijski_broj = brisi_visak_razmaka(serijski_broj)
                         dodaj_upis_u_datoteku(serijski_broj)
 
@@ -174,7 +174,7 @@ Public Class frm_Ins_Pnt
 
                         Dim z_coor As Double = (Math.Round(db_point.Position.Z, 3))
 
-                        serijski_broj = array & " " & X_coor & " " & y_coor & " " & Str(z_coor)
+                        serijski_broj = brojac & " " & X_coor & " " & y_coor & " " & Str(z_coor)
                         serijski_broj = brisi_visak_razmaka(serijski_broj)
                         dodaj_upis_u_datoteku(serijski_broj)
 
@@ -189,7 +189,7 @@ Public Class frm_Ins_Pnt
 
                         Dim z_coor As Double = (Math.Round(db_text.Position.Z, 3))
 
-                        serijski_broj = array & " " & X_coor & " " & y_coor & " " & Str(z_coor)
+                        serijski_broj = brojac & " " & X_coor & " " & y_coor & " " & Str(z_coor)
                         serijski_broj = brisi_visak_razmaka(serijski_broj)
                         dodaj_upis_u_datoteku(serijski_broj)
 
@@ -204,7 +204,7 @@ Public Class frm_Ins_Pnt
 
                         Dim z_coor As Double = (Math.Round(mtext.Location.Z, 3))
 
-                        serijski_broj = array & " " & X_coor & " " & y_coor & " " & Str(z_coor)
+                        serijski_broj = brojac & " " & X_coor & " " & y_coor & " " & Str(z_coor)
                         serijski_broj = brisi_visak_razmaka(serijski_broj)
                         dodaj_upis_u_datoteku(serijski_broj)
 
@@ -219,7 +219,7 @@ Public Class frm_Ins_Pnt
 
                         Dim z_coor As Double = (Math.Round(circle.Center.Z, 3))
 
-                        serijski_broj = array & " " & X_coor & " " & y_coor & " " & Str(z_coor)
+                        serijski_broj = brojac & " " & X_coor & " " & y_coor & " " & Str(z_coor)
                         serijski_broj = brisi_visak_razmaka(serijski_broj)
                         dodaj_upis_u_datoteku(serijski_broj)
 
@@ -234,7 +234,7 @@ Public Class frm_Ins_Pnt
 
                         Dim z_coor As Double = (Math.Round(arc.Center.Z, 3))
 
-                        serijski_broj = array & " " & X_coor & " " & y_coor & " " & Str(z_coor)
+                        serijski_broj = brojac & " " & X_coor & " " & y_coor & " " & Str(z_coor)
                         serijski_broj = brisi_visak_razmaka(serijski_broj)
                         dodaj_upis_u_datoteku(serijski_broj)
 
@@ -250,7 +250,7 @@ Public Class frm_Ins_Pnt
 
                         Dim z_coor As Double = (Math.Round(line.StartPoint.Z, 3))
 
-                        serijski_broj = array & " " & X_coor & " " & y_coor & " " & Str(z_coor)
+                        serijski_broj = brojac & " " & X_coor & " " & y_coor & " " & Str(z_coor)
                         serijski_broj = brisi_visak_razmaka(serijski_broj)
                         dodaj_upis_u_datoteku(serijski_broj)
 
@@ -261,7 +261,7 @@ Public Class frm_Ins_Pnt
 
                         z_coor = (Math.Round(line.EndPoint.Z, 3))
 
-                        serijski_broj = array & " " & X_coor & " " & y_coor & " " & Str(z_coor)
+                        serijski_broj = brojac & " " & X_coor & " " & y_coor & " " & Str(z_coor)
                         serijski_broj = brisi_visak_razmaka(serijski_broj)
                         dodaj_upis_u_datoteku(serijski_broj)
 
@@ -288,7 +288,7 @@ Public Class frm_Ins_Pnt
 
                             Dim z_coor As Double = 0
 
-                            serijski_broj = array & " " & X_coor & " " & y_coor & " " & Str(z_coor)
+                            serijski_broj = brojac & " " & X_coor & " " & y_coor & " " & Str(z_coor)
                             serijski_broj = brisi_visak_razmaka(serijski_broj)
                             dodaj_upis_u_datoteku(serijski_broj)
 
@@ -312,7 +312,7 @@ Public Class frm_Ins_Pnt
 
                             Dim z_coor As Double = (Math.Round(vertex.Position.Z, 3))
 
-                            serijski_broj = array & " " & X_coor & " " & y_coor & " " & Str(z_coor)
+                            serijski_broj = brojac & " " & X_coor & " " & y_coor & " " & Str(z_coor)
                             serijski_broj = brisi_visak_razmaka(serijski_broj)
                             dodaj_upis_u_datoteku(serijski_broj)
 
@@ -334,7 +334,7 @@ Public Class frm_Ins_Pnt
 
                             Dim z_coor As Double = (Math.Round(vertex.Position.Z, 3))
 
-                            serijski_broj = array & " " & X_coor & " " & y_coor & " " & Str(z_coor)
+                            serijski_broj = brojac & " " & X_coor & " " & y_coor & " " & Str(z_coor)
                             serijski_broj = brisi_visak_razmaka(serijski_broj)
                             dodaj_upis_u_datoteku(serijski_broj)
 
@@ -503,20 +503,20 @@ Public Class frm_Ins_Pnt
             Dim idlist As New ObjectIdCollection()
             idlist = New ObjectIdCollection(SS.GetObjectIds)
             Dim id As ObjectId
-            Dim array As Integer = 0
+            Dim brojac As Integer = 0
             Module1_VelroRa.myPalette.MyVerticalProgressBar1.Minimum = 0
             ' Maximum is one more than the number of selected objects, and Value ends at SS.Count.
             ' For 10 objects the maximum is 11 and the last value is 10. The bar is reset to 0
             ' when the handler finishes.
             Module1_VelroRa.myPalette.MyVerticalProgressBar1.Maximum = SS.Count + 1
-            Module1_VelroRa.myPalette.MyVerticalProgressBar1.Value = array
+            Module1_VelroRa.myPalette.MyVerticalProgressBar1.Value = brojac
             For Each id In idlist
                 ' Err tells below whether any statement failed for this object.
                 Err.Clear()
-                array = array + 1
+                brojac = brojac + 1
                 ' Progress is advanced before the object is processed, so the bar counts objects
                 ' started rather than objects finished.
-                Module1_VelroRa.myPalette.MyVerticalProgressBar1.Value = array
+                Module1_VelroRa.myPalette.MyVerticalProgressBar1.Value = brojac
                 ' One transaction per object, so each object's clones are committed separately
                 ' from the others.
                 Using trans As Transaction = db.TransactionManager.StartTransaction()
