@@ -111,16 +111,16 @@ Module Module1_VelroRa
                             Dim t = xy.Split("/")
                             Dim xy1 As String = t(0)
                             Dim xy2 As String = t(1)
-                            Dim c As Double = 0.6
+                            Dim decimalni_uzorak As Double = 0.6
 
                             ' 0.6 formatted in the current culture gives "0.6" or "0,6", so its
                             ' second character is the decimal separator the later string-to-Double
                             ' conversion expects.
-                            If Mid(c.ToString, 2, 1) = "." Then
+                            If Mid(decimalni_uzorak.ToString, 2, 1) = "." Then
                                 xy1 = xy1.Replace(",", ".")
                                 xy2 = xy2.Replace(",", ".")
                             End If
-                            If Mid(c.ToString, 2, 1) = "," Then
+                            If Mid(decimalni_uzorak.ToString, 2, 1) = "," Then
                                 xy1 = xy1.Replace(".", ",")
                                 xy2 = xy2.Replace(".", ",")
                             End If
@@ -152,13 +152,13 @@ Module Module1_VelroRa
                             Dim t = xy.Split("/")
                             Dim xy1 As String = t(0)
                             Dim xy2 As String = t(1)
-                            Dim c As Double = 0.6
+                            Dim decimalni_uzorak As Double = 0.6
 
-                            If Mid(c.ToString, 2, 1) = "." Then
+                            If Mid(decimalni_uzorak.ToString, 2, 1) = "." Then
                                 xy1 = xy1.Replace(",", ".")
                                 xy2 = xy2.Replace(",", ".")
                             End If
-                            If Mid(c.ToString, 2, 1) = "," Then
+                            If Mid(decimalni_uzorak.ToString, 2, 1) = "," Then
                                 xy1 = xy1.Replace(".", ",")
                                 xy2 = xy2.Replace(".", ",")
                             End If
@@ -186,13 +186,13 @@ Module Module1_VelroRa
                             Dim t = xy.Split("/")
                             Dim xy1 As String = t(0)
                             Dim xy2 As String = t(1)
-                            Dim c As Double = 0.6
+                            Dim decimalni_uzorak As Double = 0.6
 
-                            If Mid(c.ToString, 2, 1) = "." Then
+                            If Mid(decimalni_uzorak.ToString, 2, 1) = "." Then
                                 xy1 = xy1.Replace(",", ".")
                                 xy2 = xy2.Replace(",", ".")
                             End If
-                            If Mid(c.ToString, 2, 1) = "," Then
+                            If Mid(decimalni_uzorak.ToString, 2, 1) = "," Then
                                 xy1 = xy1.Replace(".", ",")
                                 xy2 = xy2.Replace(".", ",")
                             End If
@@ -223,13 +223,13 @@ Module Module1_VelroRa
                             Dim t = xy.Split("/")
                             Dim xy1 As String = t(0)
                             Dim xy2 As String = t(1)
-                            Dim c As Double = 0.6
+                            Dim decimalni_uzorak As Double = 0.6
 
-                            If Mid(c.ToString, 2, 1) = "." Then
+                            If Mid(decimalni_uzorak.ToString, 2, 1) = "." Then
                                 xy1 = xy1.Replace(",", ".")
                                 xy2 = xy2.Replace(",", ".")
                             End If
-                            If Mid(c.ToString, 2, 1) = "," Then
+                            If Mid(decimalni_uzorak.ToString, 2, 1) = "," Then
                                 xy1 = xy1.Replace(".", ",")
                                 xy2 = xy2.Replace(".", ",")
                             End If
@@ -257,13 +257,13 @@ Module Module1_VelroRa
                             Dim t = xy.Split("/")
                             Dim xy1 As String = t(0)
                             Dim xy2 As String = t(1)
-                            Dim c As Double = 0.6
+                            Dim decimalni_uzorak As Double = 0.6
 
-                            If Mid(c.ToString, 2, 1) = "." Then
+                            If Mid(decimalni_uzorak.ToString, 2, 1) = "." Then
                                 xy1 = xy1.Replace(",", ".")
                                 xy2 = xy2.Replace(",", ".")
                             End If
-                            If Mid(c.ToString, 2, 1) = "," Then
+                            If Mid(decimalni_uzorak.ToString, 2, 1) = "," Then
                                 xy1 = xy1.Replace(".", ",")
                                 xy2 = xy2.Replace(".", ",")
                             End If
@@ -292,13 +292,13 @@ Module Module1_VelroRa
                             Dim t = xy.Split("/")
                             Dim xy1 As String = t(0)
                             Dim xy2 As String = t(1)
-                            Dim c As Double = 0.6
+                            Dim decimalni_uzorak As Double = 0.6
 
-                            If Mid(c.ToString, 2, 1) = "." Then
+                            If Mid(decimalni_uzorak.ToString, 2, 1) = "." Then
                                 xy1 = xy1.Replace(",", ".")
                                 xy2 = xy2.Replace(",", ".")
                             End If
-                            If Mid(c.ToString, 2, 1) = "," Then
+                            If Mid(decimalni_uzorak.ToString, 2, 1) = "," Then
                                 xy1 = xy1.Replace(".", ",")
                                 xy2 = xy2.Replace(".", ",")
                             End If
@@ -336,13 +336,13 @@ Module Module1_VelroRa
                             Dim t = xy.Split("/")
                             Dim xx_ As String = t(0)
                             Dim yy_ As String = t(1)
-                            Dim c As Double = 0.6
+                            Dim decimalni_uzorak As Double = 0.6
 
-                            If Mid(c.ToString, 2, 1) = "." Then
+                            If Mid(decimalni_uzorak.ToString, 2, 1) = "." Then
                                 xx_ = xx_.Replace(",", ".")
                                 yy_ = yy_.Replace(",", ".")
                             End If
-                            If Mid(c.ToString, 2, 1) = "," Then
+                            If Mid(decimalni_uzorak.ToString, 2, 1) = "," Then
                                 xx_ = xx_.Replace(".", ",")
                                 yy_ = yy_.Replace(".", ",")
                             End If
@@ -354,11 +354,11 @@ Module Module1_VelroRa
                             Dim xx1_ As String = ee(0)
                             Dim yy1_ As String = ee(1)
 
-                            If Mid(c.ToString, 2, 1) = "." Then
+                            If Mid(decimalni_uzorak.ToString, 2, 1) = "." Then
                                 xx1_ = xx1_.Replace(",", ".")
                                 yy1_ = yy1_.Replace(",", ".")
                             End If
-                            If Mid(c.ToString, 2, 1) = "," Then
+                            If Mid(decimalni_uzorak.ToString, 2, 1) = "," Then
                                 xx1_ = xx1_.Replace(".", ",")
                                 yy1_ = yy1_.Replace(".", ",")
                             End If
@@ -406,13 +406,13 @@ Module Module1_VelroRa
                                 Dim xx As String = t(0)
                                 Dim yy As String = t(1)
 
-                                Dim c As Double = 0.6
+                                Dim decimalni_uzorak As Double = 0.6
 
-                                If Mid(c.ToString, 2, 1) = "." Then
+                                If Mid(decimalni_uzorak.ToString, 2, 1) = "." Then
                                     xx = xx.Replace(",", ".")
                                     yy = yy.Replace(",", ".")
                                 End If
-                                If Mid(c.ToString, 2, 1) = "," Then
+                                If Mid(decimalni_uzorak.ToString, 2, 1) = "," Then
                                     xx = xx.Replace(".", ",")
                                     yy = yy.Replace(".", ",")
                                 End If
@@ -472,13 +472,13 @@ Module Module1_VelroRa
                                 Dim xx As String = t(0)
                                 Dim yy As String = t(1)
 
-                                Dim c As Double = 0.6
+                                Dim decimalni_uzorak As Double = 0.6
 
-                                If Mid(c.ToString, 2, 1) = "." Then
+                                If Mid(decimalni_uzorak.ToString, 2, 1) = "." Then
                                     xx = xx.Replace(",", ".")
                                     yy = yy.Replace(",", ".")
                                 End If
-                                If Mid(c.ToString, 2, 1) = "," Then
+                                If Mid(decimalni_uzorak.ToString, 2, 1) = "," Then
                                     xx = xx.Replace(".", ",")
                                     yy = yy.Replace(".", ",")
                                 End If
@@ -525,13 +525,13 @@ Module Module1_VelroRa
                                 Dim xx As String = t(0)
                                 Dim yy As String = t(1)
 
-                                Dim c As Double = 0.6
+                                Dim decimalni_uzorak As Double = 0.6
 
-                                If Mid(c.ToString, 2, 1) = "." Then
+                                If Mid(decimalni_uzorak.ToString, 2, 1) = "." Then
                                     xx = xx.Replace(",", ".")
                                     yy = yy.Replace(",", ".")
                                 End If
-                                If Mid(c.ToString, 2, 1) = "," Then
+                                If Mid(decimalni_uzorak.ToString, 2, 1) = "," Then
                                     xx = xx.Replace(".", ",")
                                     yy = yy.Replace(".", ",")
                                 End If

@@ -35,23 +35,23 @@ Public Class frm_Ins_Pnt
         If c = DialogResult.OK Then
 
             ListView1.Items.Clear()
-            Dim palcic As String
+            Dim red_teksta As String
             ' Only FileName is read, so when several files are selected only the first one is
             ' loaded.
             Dim reader As StreamReader = File.OpenText(OpenFileDialog1.FileName)
             ' A file that cannot be opened leaves reader Nothing and the list empty.
             If reader Is Nothing Then Exit Sub
             Do While reader.Peek >= 0
-                palcic = reader.ReadLine
-                palcic = brisi_visak_razmaka(palcic)
+                red_teksta = reader.ReadLine
+                red_teksta = brisi_visak_razmaka(red_teksta)
                 ' Lines with no blank after collapsing, such as empty lines or a single token, are
                 ' skipped, and so are lines of fewer than four fields. Kept lines are read as
                 ' number, x, y, z, and any fields beyond the fourth are ignored.
-                If InStr(1, palcic, " ") = 0 Then
+                If InStr(1, red_teksta, " ") = 0 Then
                     Continue Do
                 End If
                 Dim s_array As String()
-                s_array = palcic.Split(New Char() {" "c})
+                s_array = red_teksta.Split(New Char() {" "c})
                 If s_array.Length < 4 Then Continue Do
                 Dim objekt As New ListViewItem
                 ' The first field is only a row label; pairing with the other list uses the row
@@ -414,20 +414,20 @@ Public Class frm_Ins_Pnt
 
             ' Replaces any previously loaded converted list.
             ListView2.Items.Clear()
-            Dim palcic As String
+            Dim red_teksta As String
             ' As with the first list, only the first selected file is read.
             Dim reader As StreamReader = File.OpenText(OpenFileDialog1.FileName)
             ' A file that cannot be opened leaves reader Nothing and the list empty.
             If reader Is Nothing Then Exit Sub
             Do While reader.Peek >= 0
-                palcic = reader.ReadLine
-                palcic = brisi_visak_razmaka(palcic)
-                If InStr(1, palcic, " ") = 0 Then
+                red_teksta = reader.ReadLine
+                red_teksta = brisi_visak_razmaka(red_teksta)
+                If InStr(1, red_teksta, " ") = 0 Then
                     Continue Do
                 End If
 
                 Dim s_array As String()
-                s_array = palcic.Split(New Char() {" "c})
+                s_array = red_teksta.Split(New Char() {" "c})
                 If s_array.Length < 4 Then Continue Do
                 Dim objekt As New ListViewItem
                 objekt = ListView2.Items.Add(s_array(0)) ' br:
@@ -551,23 +551,23 @@ Public Class frm_Ins_Pnt
                                ListView1.Items(i).SubItems(2).Text = y_coor And _
                                ListView1.Items(i).SubItems(3).Text = z_coor Then
 
-                                ' This For runs exactly once with scale_r = 0.6. scale_r.ToString
+                                ' This For runs exactly once with decimalni_uzorak = 0.6. Its ToString
                                 ' formats 0.6 with the current culture's decimal separator, so
                                 ' Mid(...,2,1) yields "." or ",". The list values are rewritten to
                                 ' that separator because CDbl parses with the current culture. For
                                 ' example, "12.5" becomes "12,5" under a comma culture.
-                                For scale_r As Double = 0.6 To 0.6 Step 1
+                                For decimalni_uzorak As Double = 0.6 To 0.6 Step 1
 
                                     Dim rtg1 As String = ListView2.Items(i).SubItems(1).Text
                                     Dim rtg2 As String = ListView2.Items(i).SubItems(2).Text
                                     Dim rtg3 As String = ListView2.Items(i).SubItems(3).Text
 
-                                    If Mid(scale_r.ToString, 2, 1) = "." Then
+                                    If Mid(decimalni_uzorak.ToString, 2, 1) = "." Then
                                         rtg1 = rtg1.Replace(",", ".")
                                         rtg2 = rtg2.Replace(",", ".")
                                         rtg3 = rtg3.Replace(",", ".")
                                     End If
-                                    If Mid(scale_r.ToString, 2, 1) = "," Then
+                                    If Mid(decimalni_uzorak.ToString, 2, 1) = "," Then
                                         rtg1 = rtg1.Replace(".", ",")
                                         rtg2 = rtg2.Replace(".", ",")
                                         rtg3 = rtg3.Replace(".", ",")
@@ -608,18 +608,18 @@ Public Class frm_Ins_Pnt
                                ListView1.Items(i).SubItems(2).Text = y_coor And _
                                ListView1.Items(i).SubItems(3).Text = z_coor Then
 
-                                For scale_r As Double = 0.6 To 0.6 Step 1
+                                For decimalni_uzorak As Double = 0.6 To 0.6 Step 1
 
                                     Dim rtg1 As String = ListView2.Items(i).SubItems(1).Text
                                     Dim rtg2 As String = ListView2.Items(i).SubItems(2).Text
                                     Dim rtg3 As String = ListView2.Items(i).SubItems(3).Text
 
-                                    If Mid(scale_r.ToString, 2, 1) = "." Then
+                                    If Mid(decimalni_uzorak.ToString, 2, 1) = "." Then
                                         rtg1 = rtg1.Replace(",", ".")
                                         rtg2 = rtg2.Replace(",", ".")
                                         rtg3 = rtg3.Replace(",", ".")
                                     End If
-                                    If Mid(scale_r.ToString, 2, 1) = "," Then
+                                    If Mid(decimalni_uzorak.ToString, 2, 1) = "," Then
                                         rtg1 = rtg1.Replace(".", ",")
                                         rtg2 = rtg2.Replace(".", ",")
                                         rtg3 = rtg3.Replace(".", ",")
@@ -658,18 +658,18 @@ Public Class frm_Ins_Pnt
                                ListView1.Items(i).SubItems(2).Text = y_coor And _
                                ListView1.Items(i).SubItems(3).Text = z_coor Then
 
-                                For scale_r As Double = 0.6 To 0.6 Step 1
+                                For decimalni_uzorak As Double = 0.6 To 0.6 Step 1
 
                                     Dim rtg1 As String = ListView2.Items(i).SubItems(1).Text
                                     Dim rtg2 As String = ListView2.Items(i).SubItems(2).Text
                                     Dim rtg3 As String = ListView2.Items(i).SubItems(3).Text
 
-                                    If Mid(scale_r.ToString, 2, 1) = "." Then
+                                    If Mid(decimalni_uzorak.ToString, 2, 1) = "." Then
                                         rtg1 = rtg1.Replace(",", ".")
                                         rtg2 = rtg2.Replace(",", ".")
                                         rtg3 = rtg3.Replace(",", ".")
                                     End If
-                                    If Mid(scale_r.ToString, 2, 1) = "," Then
+                                    If Mid(decimalni_uzorak.ToString, 2, 1) = "," Then
                                         rtg1 = rtg1.Replace(".", ",")
                                         rtg2 = rtg2.Replace(".", ",")
                                         rtg3 = rtg3.Replace(".", ",")
@@ -710,18 +710,18 @@ Public Class frm_Ins_Pnt
                                ListView1.Items(i).SubItems(2).Text = y_coor And _
                                ListView1.Items(i).SubItems(3).Text = z_coor Then
 
-                                For scale_r As Double = 0.6 To 0.6 Step 1
+                                For decimalni_uzorak As Double = 0.6 To 0.6 Step 1
 
                                     Dim rtg1 As String = ListView2.Items(i).SubItems(1).Text
                                     Dim rtg2 As String = ListView2.Items(i).SubItems(2).Text
                                     Dim rtg3 As String = ListView2.Items(i).SubItems(3).Text
 
-                                    If Mid(scale_r.ToString, 2, 1) = "." Then
+                                    If Mid(decimalni_uzorak.ToString, 2, 1) = "." Then
                                         rtg1 = rtg1.Replace(",", ".")
                                         rtg2 = rtg2.Replace(",", ".")
                                         rtg3 = rtg3.Replace(",", ".")
                                     End If
-                                    If Mid(scale_r.ToString, 2, 1) = "," Then
+                                    If Mid(decimalni_uzorak.ToString, 2, 1) = "," Then
                                         rtg1 = rtg1.Replace(".", ",")
                                         rtg2 = rtg2.Replace(".", ",")
                                         rtg3 = rtg3.Replace(".", ",")
@@ -760,18 +760,18 @@ Public Class frm_Ins_Pnt
                                ListView1.Items(i).SubItems(2).Text = y_coor And _
                                ListView1.Items(i).SubItems(3).Text = z_coor Then
 
-                                For scale_r As Double = 0.6 To 0.6 Step 1
+                                For decimalni_uzorak As Double = 0.6 To 0.6 Step 1
 
                                     Dim rtg1 As String = ListView2.Items(i).SubItems(1).Text
                                     Dim rtg2 As String = ListView2.Items(i).SubItems(2).Text
                                     Dim rtg3 As String = ListView2.Items(i).SubItems(3).Text
 
-                                    If Mid(scale_r.ToString, 2, 1) = "." Then
+                                    If Mid(decimalni_uzorak.ToString, 2, 1) = "." Then
                                         rtg1 = rtg1.Replace(",", ".")
                                         rtg2 = rtg2.Replace(",", ".")
                                         rtg3 = rtg3.Replace(",", ".")
                                     End If
-                                    If Mid(scale_r.ToString, 2, 1) = "," Then
+                                    If Mid(decimalni_uzorak.ToString, 2, 1) = "," Then
                                         rtg1 = rtg1.Replace(".", ",")
                                         rtg2 = rtg2.Replace(".", ",")
                                         rtg3 = rtg3.Replace(".", ",")
@@ -810,18 +810,18 @@ Public Class frm_Ins_Pnt
                                ListView1.Items(i).SubItems(2).Text = y_coor And _
                                ListView1.Items(i).SubItems(3).Text = z_coor Then
 
-                                For scale_r As Double = 0.6 To 0.6 Step 1
+                                For decimalni_uzorak As Double = 0.6 To 0.6 Step 1
 
                                     Dim rtg1 As String = ListView2.Items(i).SubItems(1).Text
                                     Dim rtg2 As String = ListView2.Items(i).SubItems(2).Text
                                     Dim rtg3 As String = ListView2.Items(i).SubItems(3).Text
 
-                                    If Mid(scale_r.ToString, 2, 1) = "." Then
+                                    If Mid(decimalni_uzorak.ToString, 2, 1) = "." Then
                                         rtg1 = rtg1.Replace(",", ".")
                                         rtg2 = rtg2.Replace(",", ".")
                                         rtg3 = rtg3.Replace(",", ".")
                                     End If
-                                    If Mid(scale_r.ToString, 2, 1) = "," Then
+                                    If Mid(decimalni_uzorak.ToString, 2, 1) = "," Then
                                         rtg1 = rtg1.Replace(".", ",")
                                         rtg2 = rtg2.Replace(".", ",")
                                         rtg3 = rtg3.Replace(".", ",")
@@ -870,13 +870,13 @@ Public Class frm_Ins_Pnt
                             If ListView1.Items(kk).SubItems(1).Text = X_coor And _
                                ListView1.Items(kk).SubItems(2).Text = y_coor And _
                                ListView1.Items(kk).SubItems(3).Text = z_coor Then
-                                For scale_r As Double = 0.6 To 0.6 Step 1
-                                    If Mid(scale_r.ToString, 2, 1) = "." Then
+                                For decimalni_uzorak As Double = 0.6 To 0.6 Step 1
+                                    If Mid(decimalni_uzorak.ToString, 2, 1) = "." Then
                                         rg1 = rg1.Replace(",", ".")
                                         rg2 = rg2.Replace(",", ".")
                                         rg3 = rg3.Replace(",", ".")
                                     End If
-                                    If Mid(scale_r.ToString, 2, 1) = "," Then
+                                    If Mid(decimalni_uzorak.ToString, 2, 1) = "," Then
                                         rg1 = rg1.Replace(".", ",")
                                         rg2 = rg2.Replace(".", ",")
                                         rg3 = rg3.Replace(".", ",")
@@ -912,18 +912,18 @@ Public Class frm_Ins_Pnt
                                    ListView1.Items(i).SubItems(2).Text = y_coor And _
                                    ListView1.Items(i).SubItems(3).Text = z_coor Then
 
-                                    For scale_r As Double = 0.6 To 0.6 Step 1
+                                    For decimalni_uzorak As Double = 0.6 To 0.6 Step 1
 
                                         Dim rtg1 As String = ListView2.Items(i).SubItems(1).Text
                                         Dim rtg2 As String = ListView2.Items(i).SubItems(2).Text
                                         Dim rtg3 As String = ListView2.Items(i).SubItems(3).Text
 
-                                        If Mid(scale_r.ToString, 2, 1) = "." Then
+                                        If Mid(decimalni_uzorak.ToString, 2, 1) = "." Then
                                             rtg1 = rtg1.Replace(",", ".")
                                             rtg2 = rtg2.Replace(",", ".")
                                             rtg3 = rtg3.Replace(",", ".")
                                         End If
-                                        If Mid(scale_r.ToString, 2, 1) = "," Then
+                                        If Mid(decimalni_uzorak.ToString, 2, 1) = "," Then
                                             rtg1 = rtg1.Replace(".", ",")
                                             rtg2 = rtg2.Replace(".", ",")
                                             rtg3 = rtg3.Replace(".", ",")
@@ -984,18 +984,18 @@ Public Class frm_Ins_Pnt
                                    ListView1.Items(j).SubItems(2).Text = y_coor And _
                                    ListView1.Items(j).SubItems(3).Text = z_coor Then
 
-                                    For scale_r As Double = 0.6 To 0.6 Step 1
+                                    For decimalni_uzorak As Double = 0.6 To 0.6 Step 1
 
                                         Dim rtg1 As String = ListView2.Items(j).SubItems(1).Text
                                         Dim rtg2 As String = ListView2.Items(j).SubItems(2).Text
                                         Dim rtg3 As String = ListView2.Items(j).SubItems(3).Text
 
-                                        If Mid(scale_r.ToString, 2, 1) = "." Then
+                                        If Mid(decimalni_uzorak.ToString, 2, 1) = "." Then
                                             rtg1 = rtg1.Replace(",", ".")
                                             rtg2 = rtg2.Replace(",", ".")
                                             rtg3 = rtg3.Replace(",", ".")
                                         End If
-                                        If Mid(scale_r.ToString, 2, 1) = "," Then
+                                        If Mid(decimalni_uzorak.ToString, 2, 1) = "," Then
                                             rtg1 = rtg1.Replace(".", ",")
                                             rtg2 = rtg2.Replace(".", ",")
                                             rtg3 = rtg3.Replace(".", ",")
@@ -1058,18 +1058,18 @@ Public Class frm_Ins_Pnt
                                    ListView1.Items(i).SubItems(2).Text = y_coor And _
                                    ListView1.Items(i).SubItems(3).Text = z_coor Then
 
-                                    For scale_r As Double = 0.6 To 0.6 Step 1
+                                    For decimalni_uzorak As Double = 0.6 To 0.6 Step 1
 
                                         Dim rtg1 As String = ListView2.Items(i).SubItems(1).Text
                                         Dim rtg2 As String = ListView2.Items(i).SubItems(2).Text
                                         Dim rtg3 As String = ListView2.Items(i).SubItems(3).Text
 
-                                        If Mid(scale_r.ToString, 2, 1) = "." Then
+                                        If Mid(decimalni_uzorak.ToString, 2, 1) = "." Then
                                             rtg1 = rtg1.Replace(",", ".")
                                             rtg2 = rtg2.Replace(",", ".")
                                             rtg3 = rtg3.Replace(",", ".")
                                         End If
-                                        If Mid(scale_r.ToString, 2, 1) = "," Then
+                                        If Mid(decimalni_uzorak.ToString, 2, 1) = "," Then
                                             rtg1 = rtg1.Replace(".", ",")
                                             rtg2 = rtg2.Replace(".", ",")
                                             rtg3 = rtg3.Replace(".", ",")
@@ -1121,18 +1121,18 @@ Public Class frm_Ins_Pnt
                                    ListView1.Items(i).SubItems(2).Text = y_coor And _
                                    ListView1.Items(i).SubItems(3).Text = z_coor Then
 
-                                    For scale_r As Double = 0.6 To 0.6 Step 1
+                                    For decimalni_uzorak As Double = 0.6 To 0.6 Step 1
 
                                         Dim rtg1 As String = ListView2.Items(i).SubItems(1).Text
                                         Dim rtg2 As String = ListView2.Items(i).SubItems(2).Text
                                         Dim rtg3 As String = ListView2.Items(i).SubItems(3).Text
 
-                                        If Mid(scale_r.ToString, 2, 1) = "." Then
+                                        If Mid(decimalni_uzorak.ToString, 2, 1) = "." Then
                                             rtg1 = rtg1.Replace(",", ".")
                                             rtg2 = rtg2.Replace(",", ".")
                                             rtg3 = rtg3.Replace(",", ".")
                                         End If
-                                        If Mid(scale_r.ToString, 2, 1) = "," Then
+                                        If Mid(decimalni_uzorak.ToString, 2, 1) = "," Then
                                             rtg1 = rtg1.Replace(".", ",")
                                             rtg2 = rtg2.Replace(".", ",")
                                             rtg3 = rtg3.Replace(".", ",")
