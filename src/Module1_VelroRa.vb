@@ -53,7 +53,6 @@ Module Module1_VelroRa
             myPalette.MyVerticalProgressBar1.Value = brojac
 
             Dim idArray As ObjectIdCollection
-            idArray = New ObjectIdCollection()
 
             idArray = New ObjectIdCollection(ss.GetObjectIds())
             For Each id As ObjectId In idArray

@@ -53,34 +53,34 @@ Public Class frm_Ins_Pnt
                 Dim s_array As String()
                 s_array = red_teksta.Split(New Char() {" "c})
                 If s_array.Length < 4 Then Continue Do
-                Dim objekt As New ListViewItem
+                Dim objekt As ListViewItem
                 ' The first field is only a row label; pairing with the other list uses the row
                 ' position, not this text.
                 objekt = ListView1.Items.Add(s_array(0)) ' br:
                 ' Values written as ".5" or "-.5" get a leading zero, so ".5" becomes "0.5" and
                 ' "-.5" becomes "-0.5".
-                If Strings.Left(s_array(1).ToString, 1) = "." Then
+                If Strings.Left(s_array(1), 1) = "." Then
                     s_array(1) = "0" & s_array(1)
                     s_array(1) = s_array(1).Replace(" ", "")
                 End If
-                If Strings.Left(s_array(1).ToString, 2) = "-." Then
-                    s_array(1) = Strings.Left(s_array(1).ToString, 1) + "0" + Strings.Right(s_array(1), s_array(1).Length - 1)
+                If Strings.Left(s_array(1), 2) = "-." Then
+                    s_array(1) = Strings.Left(s_array(1), 1) + "0" + Strings.Right(s_array(1), s_array(1).Length - 1)
                     s_array(1) = s_array(1).Replace(" ", "")
                 End If
-                If Strings.Left(s_array(2).ToString, 1) = "." Then
+                If Strings.Left(s_array(2), 1) = "." Then
                     s_array(2) = "0" & s_array(2)
                     s_array(2) = s_array(2).Replace(" ", "")
                 End If
-                If Strings.Left(s_array(2).ToString, 2) = "-." Then
-                    s_array(2) = Strings.Left(s_array(2).ToString, 1) + "0" + Strings.Right(s_array(2), s_array(2).Length - 1)
+                If Strings.Left(s_array(2), 2) = "-." Then
+                    s_array(2) = Strings.Left(s_array(2), 1) + "0" + Strings.Right(s_array(2), s_array(2).Length - 1)
                     s_array(2) = s_array(2).Replace(" ", "")
                 End If
-                If Strings.Left(s_array(3).ToString, 1) = "." Then
+                If Strings.Left(s_array(3), 1) = "." Then
                     s_array(3) = "0" & s_array(3)
                     s_array(3) = s_array(3).Replace(" ", "")
                 End If
-                If Strings.Left(s_array(3).ToString, 2) = "-." Then
-                    s_array(3) = Strings.Left(s_array(3).ToString, 1) + "0" + Strings.Right(s_array(3), s_array(3).Length - 1)
+                If Strings.Left(s_array(3), 2) = "-." Then
+                    s_array(3) = Strings.Left(s_array(3), 1) + "0" + Strings.Right(s_array(3), s_array(3).Length - 1)
                     s_array(3) = s_array(3).Replace(" ", "")
                 End If
                 objekt.SubItems.Add(s_array(1))
@@ -129,7 +129,7 @@ Public Class frm_Ins_Pnt
             'ovo ide u trans.
             Dim SS As SelectionSet
             SS = selection.Value
-            Dim idlist As New ObjectIdCollection()
+            Dim idlist As ObjectIdCollection
             idlist = New ObjectIdCollection(SS.GetObjectIds)
             Dim id As ObjectId
             ' The counter is per selected object and is incremented before the type tests.
@@ -429,30 +429,30 @@ Public Class frm_Ins_Pnt
                 Dim s_array As String()
                 s_array = red_teksta.Split(New Char() {" "c})
                 If s_array.Length < 4 Then Continue Do
-                Dim objekt As New ListViewItem
+                Dim objekt As ListViewItem
                 objekt = ListView2.Items.Add(s_array(0)) ' br:
-                If Strings.Left(s_array(1).ToString, 1) = "." Then
+                If Strings.Left(s_array(1), 1) = "." Then
                     s_array(1) = "0" & s_array(1)
                     s_array(1) = s_array(1).Replace(" ", "")
                 End If
-                If Strings.Left(s_array(1).ToString, 2) = "-." Then
-                    s_array(1) = Strings.Left(s_array(1).ToString, 1) + "0" + Strings.Right(s_array(1), s_array(1).Length - 1)
+                If Strings.Left(s_array(1), 2) = "-." Then
+                    s_array(1) = Strings.Left(s_array(1), 1) + "0" + Strings.Right(s_array(1), s_array(1).Length - 1)
                     s_array(1) = s_array(1).Replace(" ", "")
                 End If
-                If Strings.Left(s_array(2).ToString, 1) = "." Then
+                If Strings.Left(s_array(2), 1) = "." Then
                     s_array(2) = "0" & s_array(2)
                     s_array(2) = s_array(2).Replace(" ", "")
                 End If
-                If Strings.Left(s_array(2).ToString, 2) = "-." Then
-                    s_array(2) = Strings.Left(s_array(2).ToString, 1) + "0" + Strings.Right(s_array(2), s_array(2).Length - 1)
+                If Strings.Left(s_array(2), 2) = "-." Then
+                    s_array(2) = Strings.Left(s_array(2), 1) + "0" + Strings.Right(s_array(2), s_array(2).Length - 1)
                     s_array(2) = s_array(2).Replace(" ", "")
                 End If
-                If Strings.Left(s_array(3).ToString, 1) = "." Then
+                If Strings.Left(s_array(3), 1) = "." Then
                     s_array(3) = "0" & s_array(3)
                     s_array(3) = s_array(3).Replace(" ", "")
                 End If
-                If Strings.Left(s_array(3).ToString, 2) = "-." Then
-                    s_array(3) = Strings.Left(s_array(3).ToString, 1) + "0" + Strings.Right(s_array(3), s_array(3).Length - 1)
+                If Strings.Left(s_array(3), 2) = "-." Then
+                    s_array(3) = Strings.Left(s_array(3), 1) + "0" + Strings.Right(s_array(3), s_array(3).Length - 1)
                     s_array(3) = s_array(3).Replace(" ", "")
                 End If
                 objekt.SubItems.Add(s_array(1))
@@ -474,7 +474,6 @@ Public Class frm_Ins_Pnt
         ' A runtime error does not end the handler; execution resumes at the statement after the
         ' one that failed.
         On Error Resume Next
-        Dim serijski_broj As String = ""
         If ListView1.Items.Count = 0 Then
             MsgBox("Lista točaka je prazna!", vbOKOnly, "VelroRa")
             Exit Sub
@@ -500,7 +499,7 @@ Public Class frm_Ins_Pnt
 
             Dim SS As SelectionSet
             SS = selection.Value
-            Dim idlist As New ObjectIdCollection()
+            Dim idlist As ObjectIdCollection
             idlist = New ObjectIdCollection(SS.GetObjectIds)
             Dim id As ObjectId
             Dim brojac As Integer = 0
